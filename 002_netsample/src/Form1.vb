@@ -28,7 +28,8 @@ Public Class Form1
             ' 次のステップでこのアドレスを検索が提供しているか
             Dim keyString As Array = Split(add, "/")
             Debug.Print(keyString(2))
-            Dim key As String = keyString(2)
+            ' ホストの後のポート番号 (:8080 など) は外す / a port after the host is not part of its name
+            Dim key As String = Split(keyString(2), ":")(0)
             Debug.Print(key)
             ' The host is pasted into cmd command lines below, so only letters, digits and _ . : -
             ' may pass. The URL pattern is anchored only at its start.
@@ -56,7 +57,8 @@ Public Class Form1
             TextBox2.Text = TextBox2.Text & line
 
             ' 読み出した結果から、それらしいものが得られたか
-            If Regex.IsMatch(line, "名前:\s+" + key) Then
+            ' (別名なら正式名の後の Aliases: に出る。大文字小文字は問わない / an alias is listed under Aliases:, in any case)
+            If Regex.IsMatch(line, "(名前|Aliases):\s+" + key, RegexOptions.IgnoreCase) Then
                 ' OKならば
                 MsgBox("ドメイン " + add + " は存在します")
             Else

@@ -57,6 +57,11 @@ Public Class Form1Tests
             Assert.Contains("tracertの結果", titles)
             Dim text As String = form.Controls("TextBox2").Text
             Assert.Matches("^サーバー:(.|\n)*名前:\s+www\.example\.jp(.|\n)*PING 127\.0\.0\.1(.|\n)*traceroute to 127\.0\.0\.1", text)
+
+            ' ポート番号付き、大文字混じりの別名: どちらも tracert まで進む
+            For Each url As String In {"http://www.example.jp:8080/", "https://Web.Example.jp/"}
+                Assert.Contains("tracertの結果", Check(form, url))
+            Next
         End Using
     End Sub
 
