@@ -281,7 +281,7 @@ namespace ShiritoriGame
                 {
                 case 0:
                     // ランダム取得
-                    int pos = r.Next(lstMatch.Count - 1);
+                    int pos = r.Next(lstMatch.Count);
                     CurrentWord = lstMatch[pos].Word;
                     Description = lstMatch[pos].Description;
                     break;
@@ -555,7 +555,7 @@ namespace ShiritoriGame
                 default:
                     // The text format is one "word,description,priority" line per entry, in the
                     // system default encoding. The DicItem(string) constructor throws on any line
-                    // that does not have exactly three fields.
+                    // that has fewer than three fields.
                     string[] lstCSV = File.ReadAllLines(dicPath, System.Text.Encoding.Default);
                     foreach (string item in lstCSV)
                         dic.Add(new DicItem(item));
@@ -699,7 +699,8 @@ namespace ShiritoriGame
                 {
                     MessageOut(string.Format("取り込み→{0}, ", split[0]));
                     // Imported words get priority 0, so they rank below words learned during play.
-                    useddic.Add(new DicItem(split[0], split[1], 0));
+                    // A line without a comma has no description.
+                    useddic.Add(new DicItem(split[0], (split.Length > 1 ? split[1] : ""), 0));
                 }
             }
 
@@ -762,15 +763,15 @@ namespace ShiritoriGame
             public DicItem(string ACommaText)
             {
                 string[] split = ACommaText.Split(",".ToCharArray());
-                // A description that contains a comma would produce more than three fields and be
-                // rejected. Commas in descriptions therefore break the file.
-                if (split.Length != 3) throw new ArgumentException("辞書レコードにはカンマ区切りデータを指定してください");
+                // The word has no comma and the priority is the last field, so a description that
+                // contains commas is everything between them.
+                if (split.Length < 3) throw new ArgumentException("辞書レコードにはカンマ区切りデータを指定してください");
                 if (split[0].Length == 0) throw new ArgumentException("辞書レコードに単語が設定されていません");
                 _word = split[0];
-                _description = split[1];
+                _description = string.Join(",", split, 1, split.Length - 2);
                 _priority = 0;
                 // If the priority field does not parse, TryParse leaves the priority at 0.
-                Int32.TryParse(split[2], out _priority);
+                Int32.TryParse(split[split.Length - 1], out _priority);
             }
 
             /// <summary>

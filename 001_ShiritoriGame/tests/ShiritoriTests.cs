@@ -60,12 +60,17 @@ namespace ShiritoriGame.Tests
         public void GameLearnsWordRaisesUsedWordAndPlayerLosesOnN()
         {
             File.WriteAllText(DicPath, "ごりら,ゴリラ,3\n");
-            string output = Run("", "1", "りんご", "林檎", "らいおん");
+            string output = Run("", "1", "りんご", "林檎,赤い", "らいおん");
             Assert.Contains("「りんご」は初めての言葉です", output);
             Assert.Contains("ごりら (ゴリラ)", output);
             Assert.Contains("言葉の最後に「ん」が付いています！！", output);
             Assert.Contains("あなたの負けです", output);
-            Assert.Equal(new[] { "ごりら,ゴリラ,4", "りんご,林檎,1" }, File.ReadAllLines(DicPath));
+            string[] saved = { "ごりら,ゴリラ,4", "りんご,林檎,赤い,1" };
+            Assert.Equal(saved, File.ReadAllLines(DicPath));
+
+            // 説明にカンマがあっても次のゲームで読み直せる / the next game loads it back
+            Run("", "1", "q", "q");
+            Assert.Equal(saved, File.ReadAllLines(DicPath));
         }
 
         [Fact]
@@ -82,11 +87,11 @@ namespace ShiritoriGame.Tests
         {
             File.WriteAllText(DicPath, "りんご,林檎,1\n");
             string csv = Path.Combine(dir, "in.csv");
-            File.WriteAllText(csv, "すいか,西瓜\nメロン,melon\n苺,いちご\nーあ,x\n");
+            File.WriteAllText(csv, "すいか,西瓜\nメロン,melon\n苺,いちご\nーあ,x\nかき\n");
             string output = Run("IMP", csv);
             Assert.Contains("取り込み→すいか", output);
             Assert.Contains("スキップ→ーあ", output);
-            Assert.Equal(new[] { "すいか,西瓜,0", "りんご,林檎,1" }, File.ReadAllLines(DicPath));
+            Assert.Equal(new[] { "かき,,0", "すいか,西瓜,0", "りんご,林檎,1" }, File.ReadAllLines(DicPath));
 
             Assert.Contains("ファイルが見つかりませんでした", Run("IMP", Path.Combine(dir, "none.csv")));
         }
