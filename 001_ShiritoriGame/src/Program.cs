@@ -439,7 +439,6 @@ namespace ShiritoriGame
         {
             bool f = true;
             string Description;
-            int p;
             List<DicItem> d;
 
             // データを読み上げる
@@ -464,7 +463,7 @@ namespace ShiritoriGame
                 f = false;
             }
             // 2. 辞書検索
-            else if ((p = dic.FindIndex(t)) > -1)
+            else if (dic.FindIndex(t) > -1)
             {   // プラオリ上げる
                 // Every entry with this exact spelling is moved, including duplicates from the
                 // file. Each one gains a priority point, so frequently played words rise in the
