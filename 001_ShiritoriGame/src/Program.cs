@@ -616,10 +616,10 @@ namespace ShiritoriGame
             default:
                 // false means overwrite rather than append. The encoding matches what LoadDic
                 // reads back.
-                using (StreamWriter fi = new StreamWriter(dicPath, false, Encoding.Default))
+                using (StreamWriter fo = new StreamWriter(dicPath, false, Encoding.Default))
                 {
-                    foreach (DicItem d in dic) fi.WriteLine(d.ToString());
-                    fi.Flush();
+                    foreach (DicItem d in dic) fo.WriteLine(d.ToString());
+                    fo.Flush();
                 }
                 break;
             }
